@@ -70,7 +70,9 @@ Public Class ProBarGauge
             'do nothing else here        
         Else
             ControlPaint.DrawBorder3D(e.Graphics, ClientRectangle, _borderStyleID, _borderSideID)
-            e.Graphics.FillRectangle(New SolidBrush(MyBase.BackColor), Rct)
+            Using backBrush As New SolidBrush(MyBase.BackColor)
+                e.Graphics.FillRectangle(backBrush, Rct)
+            End Using
         End If
 
         ' A value of zero leaves only the background, so no overlay is drawn at zero either.
@@ -113,6 +115,9 @@ Public Class ProBarGauge
             e.Graphics.FillRectangle(LB, RctBarTop)
             e.Graphics.FillRectangle(LBB, RctBarBot)
             e.Graphics.FillRectangle(LS, RctBarSolid)
+            LB.Dispose()
+            LBB.Dispose()
+            LS.Dispose()
 
         Else
             'Paint normal box gradient here
@@ -120,6 +125,7 @@ Public Class ProBarGauge
             Dim RctBar As New Rectangle(0, 0, barLen, Me.Height)
             Dim LinGrad As New LinearGradientBrush(RctBar, _gcolor1, _gcolor2, CType(_gradMode, LinearGradientMode))   'set gradient end/start
             e.Graphics.FillRectangle(LinGrad, RctBar)
+            LinGrad.Dispose()
 
         End If
 
@@ -135,7 +141,9 @@ Public Class ProBarGauge
                 Dim rsa As New Rectangle(pm, 2, _segmentGap, Rct.Height + 1)                           ' gap/border region coords
                 Dim sba As New SolidBrush(MyBase.BackColor)
                 e.Graphics.FillRectangle(sba, rsa)
-                pm += _segmentSize + _segmentGap                                                       ' increment region substraction line
+                sba.Dispose()
+                ' At least 1, so a size and gap of 0 still end the loop.
+                pm += Max(1, _segmentSize + _segmentGap)                                               ' increment region substraction line
             End While
         End If
 
@@ -205,7 +213,9 @@ Public Class ProBarGauge
 
         ' draw the text overlay
 
-        g.DrawString(txtolay, _font, New SolidBrush(Me.ForeColor), textLoc)
+        Using textBrush As New SolidBrush(Me.ForeColor)
+            g.DrawString(txtolay, _font, textBrush, textLoc)
+        End Using
 
     End Sub
 
