@@ -130,9 +130,9 @@ Public Class ProBarGaugeTests
             Assert.Equal(Color.Red.ToArgb, bmp.GetPixel(x + 1, 10).ToArgb)
         Next
         ' Size and gap both 0 must still finish painting, with the bar left whole.
-        Dim noGaps As Task(Of Bitmap) = Task.Run(Function() Render(New ProBarGauge With {.Value = 100,
-            .GradientMode = ProBarGauge.GradientModeEnum.Horizontal, .GradientColor1 = Color.Red,
-            .GradientColor2 = Color.Red, .Segmented = True, .SegmentSize = 0, .SegmentGap = 0}))
+        gauge.SegmentSize = 0
+        gauge.SegmentGap = 0
+        Dim noGaps As Task(Of Bitmap) = Task.Run(Function() Render(gauge))
         Assert.True(noGaps.Wait(10000))
         Assert.Equal(Color.Red.ToArgb, noGaps.Result.GetPixel(6, 10).ToArgb)
     End Sub
