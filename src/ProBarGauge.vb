@@ -14,10 +14,7 @@ Public Class ProBarGauge
     Dim _cVal As Double = 25   'current value
     Dim _gcolor1 As Color = Color.PaleGreen
     Dim _gcolor2 As Color = Color.LimeGreen
-    ''' <summary>
-    ''' 4 is GradientModeEnum.HighLight.
-    ''' </summary>
-    Dim _gradMode As Integer = 4
+    Dim _gradMode As GradientModeEnum = GradientModeEnum.HighLight
     Dim _segmented As Boolean = False
     Dim _segmentSize As Double = 6
     Dim _segmentGap As Double = 1
@@ -27,7 +24,7 @@ Public Class ProBarGauge
     Dim _overLayID As OverlayStyleEnum = OverlayStyleEnum.None
 
     Dim _roundCorners As Boolean
-    Dim _preset As Integer
+    Dim _preset As GradientPresetEnum
 
     Dim _maxValue As Double = 100
 
@@ -92,10 +89,10 @@ Public Class ProBarGauge
         ' Trims 4 pixels off any bar longer than 6. A full bar at Width 240 becomes 236.
         If barLen > 6 Then barLen = barLen - 4
 
-        ' The value 4 is GradientModeEnum.HighLight, which is drawn as two mirrored bands. Values
-        ' 0 to 3 are cast straight to LinearGradientMode below, so GradientModeEnum must keep the
-        ' LinearGradientMode order for those four.
-        If _gradMode = 4.0 Then                                              'true is gradientmode highlight
+        ' HighLight is drawn as two mirrored bands. The other modes are cast straight to
+        ' LinearGradientMode below, so GradientModeEnum must keep the LinearGradientMode order
+        ' for those four.
+        If _gradMode = GradientModeEnum.HighLight Then
 
             'paint the top bar accented top and botton segments here
 
@@ -413,12 +410,12 @@ Public Class ProBarGauge
     Public Property GradientPreset() As GradientPresetEnum             '<=== add more here as you like
 
         Get
-            Return CType(_preset, GradientPresetEnum)
+            Return _preset
         End Get
         Set(ByVal Value As GradientPresetEnum)
             ' Colors go through GradientColor1/2 so each one repaints. None keeps the current
             ' colors and does not repaint.
-            _preset = CInt(Value)
+            _preset = Value
             Select Case Value
                 Case GradientPresetEnum.None
                     'do nothing - keep custom colors
@@ -457,7 +454,7 @@ Public Class ProBarGauge
     End Property
 
     ''' <summary>
-    ''' HighLight must stay 4, since OnPaint tests that number.
+    ''' The first four keep the LinearGradientMode order, since OnPaint casts them to it.
     ''' </summary>
     Public Enum GradientModeEnum                                      '<== LinearGradientMode check here for more gradient fills
         Horizontal
@@ -470,10 +467,10 @@ Public Class ProBarGauge
     <Description("Defines the gradient directional fill for the underlying brush."), Category("Appearance")> _
     Public Property GradientMode() As GradientModeEnum                                          '<=== preview this if you change colors from code
         Get
-            Return CType(_gradMode, GradientModeEnum)
+            Return _gradMode
         End Get
         Set(ByVal Value As GradientModeEnum)
-            _gradMode = CInt(Value)
+            _gradMode = Value
             Invalidate()
         End Set
     End Property
