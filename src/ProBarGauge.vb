@@ -163,21 +163,20 @@ Public Class ProBarGauge
         ' This is the raw length. It has none of the 1 pixel minimum or 4 pixel trim applied in
         ' OnPaint.
         Dim barLen As Integer = (Me.Width / _maxValue) * _cVal  'current length of the bar
-        Dim txtolay As String = ""
+        Dim overlayText As String = ""
 
         Select Case OverlayStyle                                'match OverLay type and set overlay text and return measure to size textrect
             Case OverlayStyleEnum.Percent
-                ' Zero decimals. For example, 25 of 100 gives "25%". The measured and drawn
-                ' strings must match so the alignment maths holds.
-                TextSize = g.MeasureString(FormatPercent(_cVal / _maxValue, 0, TriState.False, TriState.False, TriState.True), _font)
-                txtolay = FormatPercent(_cVal / _maxValue, 0, TriState.False, TriState.False, TriState.True)
+                ' Zero decimals. For example, 25 of 100 gives "25%".
+                overlayText = FormatPercent(_cVal / _maxValue, 0, TriState.False, TriState.False, TriState.True)
+                TextSize = g.MeasureString(overlayText, _font)
             Case OverlayStyleEnum.Value
                 ' _cVal only ever receives whole numbers, so this prints something like "25".
-                TextSize = g.MeasureString(CType(_cVal, String), _font)
-                txtolay = CStr(_cVal)
+                overlayText = CStr(_cVal)
+                TextSize = g.MeasureString(overlayText, _font)
             Case OverlayStyleEnum.Text
-                TextSize = g.MeasureString(_text, _font)
-                txtolay = _text
+                overlayText = _text
+                TextSize = g.MeasureString(overlayText, _font)
         End Select
 
         'adjust textARect Y value for vertical centering of text (approx)
@@ -211,7 +210,7 @@ Public Class ProBarGauge
         ' draw the text overlay
 
         Using textBrush As New SolidBrush(Me.ForeColor)
-            g.DrawString(txtolay, _font, textBrush, textLoc)
+            g.DrawString(overlayText, _font, textBrush, textLoc)
         End Using
 
     End Sub
