@@ -48,7 +48,7 @@ Public Class ProBarGauge
         ' Kept so DrawOverlay can draw. It is valid only during this paint call, so DrawOverlay
         ' must only be called from here.
         g = e.Graphics      'set global reference to Graphics property in OnPaint event object
-        Dim overlay As Integer
+        Dim halfHeight As Integer
         ' Inset 3 pixels on every side. For example, 240x20 gives (3,3,234,14), which is used for
         ' the background fill and the segment gap height.
         Dim Rct As Rectangle = ClientRectangle
@@ -77,7 +77,7 @@ Public Class ProBarGauge
 
         ' Half the height is the seam between the top and bottom bands. At Height 20 this gives
         ' bands at y 2 and y 10, each 8 high, with a 2 pixel solid strip at y 9 over the seam.
-        overlay = CInt(Me.Height / 2)
+        halfHeight = CInt(Me.Height / 2)
 
         ' Width per unit times value. For example, with Width 240, MaxValue 100 and Value 25 this
         ' gives 60, trimmed to 56 below. MaxValue is clamped to at least 1, so this never divides
@@ -96,25 +96,22 @@ Public Class ProBarGauge
 
             'paint the top bar accented top and botton segments here
 
-            Dim LB As LinearGradientBrush                                    'first color gradient band  
-            Dim LBB As LinearGradientBrush
-            Dim LS As SolidBrush
-            Dim RctBarTop As New Rectangle(2, 2, barLen, overlay - 2)
-            Dim RctBarBot As New Rectangle(2, overlay, barLen, overlay - 2)
-            Dim RctBarSolid As New Rectangle(2, overlay - 1, barLen, 2)
+            Dim RctBarTop As New Rectangle(2, 2, barLen, halfHeight - 2)
+            Dim RctBarBot As New Rectangle(2, halfHeight, barLen, halfHeight - 2)
+            Dim RctBarSolid As New Rectangle(2, halfHeight - 1, barLen, 2)
 
-            ' A LinearGradientBrush needs a non-empty rectangle. Height 5 rounds overlay to 2 and
-            ' gives a band height of 0, so highlight mode needs a Height of at least 6.
-            LB = New LinearGradientBrush(RctBarTop, _gcolor1, _gcolor2, LinearGradientMode.Vertical)
-            LBB = New LinearGradientBrush(RctBarBot, _gcolor2, _gcolor1, LinearGradientMode.Vertical)
-            LS = New SolidBrush(_gcolor2)
+            ' A LinearGradientBrush needs a non-empty rectangle. Height 5 rounds halfHeight to 2
+            ' and gives a band height of 0, so highlight mode needs a Height of at least 6.
+            Dim topBrush As New LinearGradientBrush(RctBarTop, _gcolor1, _gcolor2, LinearGradientMode.Vertical)
+            Dim bottomBrush As New LinearGradientBrush(RctBarBot, _gcolor2, _gcolor1, LinearGradientMode.Vertical)
+            Dim seamBrush As New SolidBrush(_gcolor2)
 
-            e.Graphics.FillRectangle(LB, RctBarTop)
-            e.Graphics.FillRectangle(LBB, RctBarBot)
-            e.Graphics.FillRectangle(LS, RctBarSolid)
-            LB.Dispose()
-            LBB.Dispose()
-            LS.Dispose()
+            e.Graphics.FillRectangle(topBrush, RctBarTop)
+            e.Graphics.FillRectangle(bottomBrush, RctBarBot)
+            e.Graphics.FillRectangle(seamBrush, RctBarSolid)
+            topBrush.Dispose()
+            bottomBrush.Dispose()
+            seamBrush.Dispose()
 
         Else
             'Paint normal box gradient here
@@ -131,16 +128,16 @@ Public Class ProBarGauge
 
             'cut the bar up into segments if segmentation = true here
 
-            Dim pm As Integer = CInt(_segmentSize)                                                     ' segment 
+            Dim gapX As Integer = CInt(_segmentSize)
             ' Paints BackColor gaps over the bar. With size 6 and gap 1 the gaps start at x 6, 13,
             ' 20 and so on, up to the bar end.
-            While pm < barLen
-                Dim rsa As New Rectangle(pm, 2, _segmentGap, Rct.Height + 1)                           ' gap/border region coords
-                Dim sba As New SolidBrush(MyBase.BackColor)
-                e.Graphics.FillRectangle(sba, rsa)
-                sba.Dispose()
+            While gapX < barLen
+                Dim gapRect As New Rectangle(gapX, 2, _segmentGap, Rct.Height + 1)
+                Dim gapBrush As New SolidBrush(MyBase.BackColor)
+                e.Graphics.FillRectangle(gapBrush, gapRect)
+                gapBrush.Dispose()
                 ' At least 1, so a size and gap of 0 still end the loop.
-                pm += Max(1, _segmentSize + _segmentGap)                                               ' increment region substraction line
+                gapX += Max(1, _segmentSize + _segmentGap)
             End While
         End If
 
